@@ -33,7 +33,7 @@ Module Host
         End If
         If args.Length >= 3 Then
             Dim parts As String() = args(2).Split("."c)
-            task.Consumer = New TaskConsumer(New ActiveData(parts(0), parts(parts.Length - 1), args.Skip(3).ToArray()))
+            task.Consumer = New TaskConsumer(New ActiveData(parts(0), parts(1), args.Skip(3).ToArray()))
         End If
 
         Dim stateFile As String = args(1)
