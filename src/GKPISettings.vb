@@ -327,6 +327,10 @@ Public Class GKPISettings
             ' value from the last row read.
             sb.Append("call symput(" & Chr(34) & "mac_actual_1" & Chr(34) & ",'" & _actual_var_1 & "'n);" & System.Environment.NewLine)
         End If
+        ' A typed actual value, used only when no column is chosen, feeds the bounds step too.
+        If _actual_var_1 = "" And _actualvalue <> "" Then
+            sb.Append("call symput(" & Chr(34) & "mac_actual_1" & Chr(34) & "," & _actualvalue & ");" & System.Environment.NewLine)
+        End If
         If _target_var_1 <> "" Then
             ' Same rule as the actual column: the target macro variable keeps the last row's
             ' value.
@@ -422,7 +426,22 @@ Public Class GKPISettings
         sb.Append("    call symput(" & Chr(34) & "mac_b3" & Chr(34) & ",75000000000);" & System.Environment.NewLine)
         sb.Append("    call symput(" & Chr(34) & "mac_b4" & Chr(34) & ",100000000000);" & System.Environment.NewLine)
         sb.Append("  end;" & System.Environment.NewLine)
+        ' Above the last tier, the limit is the next power of ten, split as in the tiers above.
+        sb.Append("  else do;" & System.Environment.NewLine)
+        sb.Append("    limit=10**ceil(log10(&mac_actual_1));" & System.Environment.NewLine)
+        sb.Append("    call symput(" & Chr(34) & "mac_b2" & Chr(34) & ",.25*limit);" & System.Environment.NewLine)
+        sb.Append("    call symput(" & Chr(34) & "mac_b3" & Chr(34) & ",.75*limit);" & System.Environment.NewLine)
+        sb.Append("    call symput(" & Chr(34) & "mac_b4" & Chr(34) & ",limit);" & System.Environment.NewLine)
+        sb.Append("  end;" & System.Environment.NewLine)
 
+        sb.Append("end;" & System.Environment.NewLine)
+        ' A negative actual gets the mirrored range: from minus the next power of ten up to 0.
+        sb.Append("else if &mac_actual_1  <0 then do;" & System.Environment.NewLine)
+        sb.Append("    limit=10**ceil(log10(abs(&mac_actual_1)));" & System.Environment.NewLine)
+        sb.Append("    call symput(" & Chr(34) & "mac_b1" & Chr(34) & ",-limit);" & System.Environment.NewLine)
+        sb.Append("    call symput(" & Chr(34) & "mac_b2" & Chr(34) & ",-.75*limit);" & System.Environment.NewLine)
+        sb.Append("    call symput(" & Chr(34) & "mac_b3" & Chr(34) & ",-.25*limit);" & System.Environment.NewLine)
+        sb.Append("    call symput(" & Chr(34) & "mac_b4" & Chr(34) & ",0);" & System.Environment.NewLine)
         sb.Append("end;" & System.Environment.NewLine)
         sb.Append("run;" & System.Environment.NewLine)
         sb.Append(System.Environment.NewLine & "")
@@ -460,11 +479,12 @@ Public Class GKPISettings
             sb.Append(" " & _charttype1)
         End If
 
-        ' A chosen column is referenced through the macro variable set in the first DATA step.
+        ' A chosen column is referenced through the macro variable set in the first DATA step. As
+        ' with target=, only one actual= is written, and a typed value is used only without a column.
         If _actual_var_1 <> "" Then
             sb.Append(" actual=&mac_actual_1")
         End If
-        If ActualValue <> "" Then
+        If _actual_var_1 = "" And ActualValue <> "" Then
             sb.Append(" actual=" & ActualValue)
         End If
 
@@ -508,10 +528,10 @@ Public Class GKPISettings
             sb.Append(" target=" & _targetvalue)
         End If
 
-        ' Label text is placed between single quotes unchanged.
+        ' Label text is placed between single quotes, with each quote in it doubled.
         If _label1 <> "" Then
             sb.Append(System.Environment.NewLine)
-            sb.Append(" label='" & _label1 & "'")
+            sb.Append(" label='" & _label1.Replace("'", "''") & "'")
         End If
 
         ' lfont= is written if any of font, height or colour is set. Label1Height defaults to "20
@@ -674,8 +694,8 @@ Public Class GKPISettings
                 End If
 
             End If
-            ' Footnote text is placed between single quotes unchanged.
-            sb.Append(" '" & _footnote1text & "';")
+            ' Footnote text is placed between single quotes, with each quote in it doubled.
+            sb.Append(" '" & _footnote1text.Replace("'", "''") & "';")
             sb.Append(System.Environment.NewLine)
         End If
         ' RUN draws the chart, and QUIT then ends the procedure.

@@ -43,10 +43,19 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub TypedActualValueFeedsTheDefaultBoundsForAnySign()
+        Dim c As String = Code(New GKPISettings() With {.ActualValue = "-5"})
+        Assert.Contains("call symput(""mac_actual_1"",-5);", c)
+        Assert.Contains(" speedometer actual=-5 bounds=(", c)
+        Assert.Contains("else if &mac_actual_1  <0 then do;", c)
+        Assert.Contains("  else do;" & Environment.NewLine & "    limit=10**ceil(log10(&mac_actual_1));", c)
+    End Sub
+
+    <Fact>
     Public Sub FootnoteIsLeftOutWithoutText()
         Assert.DoesNotContain("footnote1", Code(New GKPISettings() With {.Footnote1Font = "Arial", .Footnote1Height = "8 PT"}))
-        Assert.Contains(" footnote1 f= 'Arial' h= 8 PT 'Q4';" & Environment.NewLine & "RUN;", _
-            Code(New GKPISettings() With {.Footnote1Text = "Q4", .Footnote1Font = "Arial", .Footnote1Height = "8 PT"}))
+        Assert.Contains(" footnote1 f= 'Arial' h= 8 PT 'Q4''s';" & Environment.NewLine & "RUN;", _
+            Code(New GKPISettings() With {.Footnote1Text = "Q4's", .Footnote1Font = "Arial", .Footnote1Height = "8 PT"}))
     End Sub
 
     <Fact>

@@ -45,10 +45,10 @@ Public Class TaskTests
     <Fact>
     Public Sub SavedStateRestoresTheSameProgram()
         Dim task As GKPI = OnSales()
-        task.RestoreStateFromXml(StateOf(New GKPISettings() With {.Label1 = "Sales", .Bounds1Color = Color.SteelBlue.ToArgb(), .ChartType1 = "hslider"}))
+        task.RestoreStateFromXml(StateOf(New GKPISettings() With {.Label1 = "Bob's Sales", .Bounds1Color = Color.SteelBlue.ToArgb(), .ChartType1 = "hslider"}))
         Dim restored As GKPI = OnSales()
         restored.RestoreStateFromXml(task.GetXmlState())
-        Assert.Contains("label='Sales'", restored.GetSasCode())
+        Assert.Contains("label='Bob''s Sales'", restored.GetSasCode())
         Assert.Equal(task.GetSasCode(), restored.GetSasCode())
     End Sub
 End Class
