@@ -313,8 +313,8 @@ Public Class GKPISettings
     Public Function GetSasCode(ByVal Libref As String, ByVal Member As String) As String
         Dim sb As New StringBuilder()
 
-        sb.Append(System.Environment.NewLine & "")
-        sb.Append(System.Environment.NewLine & "")
+        sb.Append(System.Environment.NewLine)
+        sb.Append(System.Environment.NewLine)
 
         ' This step must run before "data bounds". CALL SYMPUT values exist only after a DATA step
         ' ends, and &mac_actual_1 in the next step resolves when that step is compiled.
@@ -338,7 +338,7 @@ Public Class GKPISettings
         End If
 
         sb.Append("run;" & System.Environment.NewLine)
-        sb.Append(System.Environment.NewLine & "")
+        sb.Append(System.Environment.NewLine)
 
         ' No SET statement, so this step runs exactly once and only creates macro variables. The
         ' tiers below supply defaults for any bound the user left empty.
@@ -444,7 +444,7 @@ Public Class GKPISettings
         sb.Append("    call symput(" & Chr(34) & "mac_b4" & Chr(34) & ",0);" & System.Environment.NewLine)
         sb.Append("end;" & System.Environment.NewLine)
         sb.Append("run;" & System.Environment.NewLine)
-        sb.Append(System.Environment.NewLine & "")
+        sb.Append(System.Environment.NewLine)
 
 
         ' reset=all clears graphics options left over from earlier code in the session. The same
@@ -458,7 +458,7 @@ Public Class GKPISettings
         End If
         sb.Append(";" & System.Environment.NewLine)
 
-        sb.Append(System.Environment.NewLine & "")
+        sb.Append(System.Environment.NewLine)
 
 
         sb.Append("proc gkpi mode=")
@@ -701,7 +701,7 @@ Public Class GKPISettings
         ' RUN draws the chart, and QUIT then ends the procedure.
         sb.Append("RUN;" & System.Environment.NewLine)
         sb.Append("QUIT;" & System.Environment.NewLine)
-        sb.Append(System.Environment.NewLine & "")
+        sb.Append(System.Environment.NewLine)
         Return sb.ToString
 
     End Function
