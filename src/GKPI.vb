@@ -46,24 +46,20 @@ Public Class GKPI
     Public Overrides Function GetSasCode() As String
         ' Library and member come from the consumer's active data at code-generation time, not
         ' from the saved settings.
-        Return _settings.GetSasCode(CType(Me.Consumer, ISASTaskConsumer).ActiveData.Library, CType(Me.Consumer, ISASTaskConsumer).ActiveData.Member)
+        Return _settings.GetSasCode(Me.Consumer.ActiveData.Library, Me.Consumer.ActiveData.Member)
     End Function
 
     Public Overrides Function GetXmlState() As String
-        Dim state As String
         Using s As New StringWriter()
             Dim serializer As New XmlSerializer(GetType(GKPISettings))
             serializer.Serialize(s, _settings)
-            state = s.ToString
+            Return s.ToString
         End Using
-        Return state
     End Function
 
     Public Overrides Sub RestoreStateFromXml(ByVal xmlState As String)
         Using s As New StringReader(xmlState)
-            Dim t As System.Type = GetType(GKPISettings)
-            Dim serializer As XmlSerializer
-            serializer = New XmlSerializer(t)
+            Dim serializer As New XmlSerializer(GetType(GKPISettings))
             ' Replaces the settings wholesale. The XML must match the GKPISettings shape that
             ' GetXmlState writes, or Deserialize throws.
             _settings = CType(serializer.Deserialize(s), GKPISettings)
